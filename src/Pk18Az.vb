@@ -45,11 +45,11 @@ Public Class Pk18Az
         Console.WriteLine("All tasks have been cleared.")
     End Sub
 
-    ' 5. Sub to Send an Email (Placeholder for SMTP Settings)
+    ' 5. Sub to Send an Email (SMTP server from SMTP_HOST and SMTP_PORT)
     Public Sub SendEmail(ByVal toEmail As String, ByVal subject As String, ByVal body As String)
         Try
-            Dim smtpClient As New SmtpClient("smtp.example.com") ' SMTP server address
-            smtpClient.Port = 587
+            Dim smtpClient As New SmtpClient(If(Environment.GetEnvironmentVariable("SMTP_HOST"), "smtp.example.com")) ' SMTP server address
+            smtpClient.Port = CInt(If(Environment.GetEnvironmentVariable("SMTP_PORT"), "587"))
             smtpClient.Credentials = New System.Net.NetworkCredential("user@example.com", "password")
             smtpClient.EnableSsl = True
 
@@ -533,22 +533,20 @@ Public Class Pk18Az
 
     ' 41. `Function` to Encode a QR Code Graphic in Base64
     Public Function Base64Encode(ByVal plainText As String) As String
-        Dim createQrCode As Object = New Object()
+        ' Create the QR code data from the text
+        Dim qrCodeImage As Object = CreateQrCode(plainText)
 
-        ' Create the QR code image from the text
-        Dim qrCodeImage As Object = createQrCode.CreateQrCode(plainText)
-
-        ' Get the graphic of the QR code (with a specified size)
-        Dim qrCode As Object = New Object()
+        ' Get the PNG graphic of the QR code (with a specified size)
+        Dim qrCode As Object = New PngByteQRCode(qrCodeImage)
         Dim graphic As Object = qrCode.GetGraphic(20)
 
         ' Convert the graphic into a Base64 string
         Return Convert.ToBase64String(graphic)
     End Function
 
-    ' 42. `Function` to Create a QR Code (returns an empty object)
+    ' 42. `Function` to Create the QR Code data of a text
     Public Function CreateQrCode(ByVal vbData As String) As Object
-        Return New Object
+        Return New QRCodeGenerator().CreateQrCode(vbData, QRCodeGenerator.ECCLevel.Q)
     End Function
 
     ' 43. `Function` to Multiply Two Matrices
@@ -589,33 +587,34 @@ Public Class Pk18Az
         Dim rand As New Random()
 
         ' Initialize all cells to wall (false)
-        Dim queue As New Queue(Of Tuple(Of Integer, Integer))()
+        Dim stack As New Stack(Of Tuple(Of Integer, Integer, Integer, Integer))() ' a cell and the cell it is reached from
         Dim startX As Integer = rand.Next(0, width)
         Dim startY As Integer = rand.Next(0, height)
 
-        queue.Enqueue(New Tuple(Of Integer, Integer)(startX, startY))
-        While queue.Count > 0
-            Dim current As Tuple(Of Integer, Integer) = queue.Dequeue()
+        stack.Push(New Tuple(Of Integer, Integer, Integer, Integer)(startX, startY, startX, startY))
+        While stack.Count > 0
+            Dim current As Tuple(Of Integer, Integer, Integer, Integer) = stack.Pop()
             Dim x As Integer = current.Item1
             Dim y As Integer = current.Item2
 
             If maze(x, y) Then Continue While
             maze(x, y) = True
+            maze((x + current.Item3) \ 2, (y + current.Item4) \ 2) = True ' Open the wall in between
 
-            ' Add neighbors to the queue
+            ' Add the neighbors two cells away, in random order
             Dim neighbors As New List(Of Tuple(Of Integer, Integer)) From {
-            New Tuple(Of Integer, Integer)(x + 1, y),
-            New Tuple(Of Integer, Integer)(x - 1, y),
-            New Tuple(Of Integer, Integer)(x, y + 1),
-            New Tuple(Of Integer, Integer)(x, y - 1)
+            New Tuple(Of Integer, Integer)(x + 2, y),
+            New Tuple(Of Integer, Integer)(x - 2, y),
+            New Tuple(Of Integer, Integer)(x, y + 2),
+            New Tuple(Of Integer, Integer)(x, y - 2)
         }
 
-            For Each neighbor In neighbors
+            For Each neighbor In neighbors.OrderBy(Function(n) rand.Next())
                 Dim nx As Integer = neighbor.Item1
                 Dim ny As Integer = neighbor.Item2
 
                 If nx >= 0 AndAlso nx < width AndAlso ny >= 0 AndAlso ny < height AndAlso Not maze(nx, ny) Then
-                    queue.Enqueue(New Tuple(Of Integer, Integer)(nx, ny))
+                    stack.Push(New Tuple(Of Integer, Integer, Integer, Integer)(nx, ny, x, y))
                 End If
             Next
         End While
@@ -711,7 +710,7 @@ Public Class Pk18Az
             population.AddRange(offspring)
         Next
 
-        Return population.Max()
+        Return population.OrderByDescending(Function(individual) fitnessFunction(individual)).First()
     End Function
 
     ' `Function` to Evaluate an Arithmetic Expression
@@ -750,10 +749,11 @@ Public Class Pk18Az
         ' Initialize turtle's state
         Dim result As New System.Text.StringBuilder()
 
-        Dim drawLine = Sub(remainingLines As Integer, currentLength As Double, currentAngle As Double)
+        Dim drawLine As Action(Of Integer, Double, Double) = Sub(remainingLines As Integer, currentLength As Double, currentAngle As Double)
                            If remainingLines > 0 Then
                                ' Add the current line segment to the result
                                result.AppendLine($"Line: Length={currentLength}, Angle={currentAngle}")
+                               drawLine(remainingLines - 1, currentLength, currentAngle + angleChange)
                            End If
                        End Sub
 
@@ -885,17 +885,17 @@ Public Class Pk18Az
     End Function
 
     ' 51. `Function` to Implement a Simple Pub/Sub System
-    Public Function SimplePubSub() As Object
+    Public Function SimplePubSub() As (Subscribe As Action(Of String, Action(Of Object)), Publish As Action(Of String, Object))
         Dim subscribers As New Dictionary(Of String, List(Of Action(Of Object)))()
 
-        Dim subscribe = Sub(topic As String, callback As Action(Of Object))
+        Dim subscribe As Action(Of String, Action(Of Object)) = Sub(topic As String, callback As Action(Of Object))
                             If Not subscribers.ContainsKey(topic) Then
                                 subscribers(topic) = New List(Of Action(Of Object))()
                             End If
                             subscribers(topic).Add(callback)
                         End Sub
 
-        Dim publish = Sub(topic As String, message As Object)
+        Dim publish As Action(Of String, Object) = Sub(topic As String, message As Object)
                           If subscribers.ContainsKey(topic) Then
                               For Each callback In subscribers(topic)
                                   callback.Invoke(message)
@@ -903,7 +903,7 @@ Public Class Pk18Az
                           End If
                       End Sub
 
-        Return publish
+        Return (subscribe, publish)
     End Function
 
     ' 52. `Function` to Convert a matrix to a grayscale image
@@ -947,7 +947,7 @@ Public Class Pk18Az
         Else
             ' Split along the dimension with more distinct values
             Dim xDimension As Integer = If(commands.Select(Function(command) command.Item1).Distinct().Count() > commands.Select(Function(command) command.Item2).Distinct().Count(), 1, 2)
-            Dim median As Integer = commands.Select(Function(command) If(xDimension = 1, command.Item1, command.Item2)).OrderBy(Function(v) v).ElementAt(commands.Count \ 2)
+            Dim median As Integer = commands.Select(Function(command) If(xDimension = 1, command.Item1, command.Item2)).OrderBy(Function(v) v).ElementAt((commands.Count - 1) \ 2)
 
             ' Partition commands into groups based on the median
             Dim lowerCommands = commands.Where(Function(command) If(xDimension = 1, command.Item1, command.Item2) <= median).ToList()
