@@ -8,7 +8,7 @@ Imports System.Threading
 Public Class Pk18Az
 
     Private taskList As New List(Of String)()
-    Private communicationLog As New Dictionary(Of Date, String)()
+    Private communicationLog As New List(Of KeyValuePair(Of Date, String))()
     Private userPreferences As New Dictionary(Of String, String)()
 
     ' 1. Sub to Add a New Task
@@ -35,7 +35,7 @@ Public Class Pk18Az
     ' 3. Sub to Log a Communication Entry
     Public Sub LogCommunication(ByVal logMessage As String)
         Dim timestamp As Date = Date.Now
-        communicationLog(timestamp) = logMessage
+        communicationLog.Add(New KeyValuePair(Of Date, String)(timestamp, logMessage))
         Console.WriteLine($"Communication Logged at {timestamp}: {logMessage}")
     End Sub
 
@@ -48,19 +48,21 @@ Public Class Pk18Az
     ' 5. Sub to Send an Email (SMTP server from SMTP_HOST and SMTP_PORT)
     Public Sub SendEmail(ByVal toEmail As String, ByVal subject As String, ByVal body As String)
         Try
-            Dim smtpClient As New SmtpClient(If(Environment.GetEnvironmentVariable("SMTP_HOST"), "smtp.example.com")) ' SMTP server address
-            smtpClient.Port = CInt(If(Environment.GetEnvironmentVariable("SMTP_PORT"), "587"))
-            smtpClient.Credentials = New System.Net.NetworkCredential("user@example.com", "password")
-            smtpClient.EnableSsl = True
+            Using smtpClient As New SmtpClient(If(Environment.GetEnvironmentVariable("SMTP_HOST"), "smtp.example.com")) ' SMTP server address
+                smtpClient.Port = CInt(If(Environment.GetEnvironmentVariable("SMTP_PORT"), "587"))
+                smtpClient.Credentials = New System.Net.NetworkCredential("user@example.com", "password")
+                smtpClient.EnableSsl = True
 
-            Dim mailMessage As New MailMessage()
-            mailMessage.From = New MailAddress("user@example.com")
-            mailMessage.To.Add(toEmail)
-            mailMessage.Subject = subject
-            mailMessage.Body = body
+                Using mailMessage As New MailMessage()
+                    mailMessage.From = New MailAddress("user@example.com")
+                    mailMessage.To.Add(toEmail)
+                    mailMessage.Subject = subject
+                    mailMessage.Body = body
 
-            smtpClient.Send(mailMessage)
-            Console.WriteLine($"Email sent to {toEmail}")
+                    smtpClient.Send(mailMessage)
+                    Console.WriteLine($"Email sent to {toEmail}")
+                End Using
+            End Using
         Catch ex As Exception
             Console.WriteLine($"Failed to send email: {ex.Message}")
         End Try
@@ -197,7 +199,7 @@ Public Class Pk18Az
     ' 20. `Function` to Encrypt a String using AES
     Public Function EncryptString(ByVal plainText As String, ByVal key As String) As String
         Using aes As New AesCryptoServiceProvider()
-            aes.Key = System.Text.Encoding.UTF8.GetBytes(key.PadRight(32).Substring(0, 32))
+            aes.Key = System.Text.Encoding.UTF8.GetBytes(key.PadRight(32).Substring(0, 32)).Take(32).ToArray()
             aes.IV = New Byte(15) {}
             Using encryptor As ICryptoTransform = aes.CreateEncryptor(aes.Key, aes.IV)
                 Dim buffer As Byte() = System.Text.Encoding.UTF8.GetBytes(plainText)
@@ -210,7 +212,7 @@ Public Class Pk18Az
     ' 21. `Function` to Decrypt a String using AES
     Public Function DecryptString(ByVal cipherText As String, ByVal key As String) As String
         Using aes As New AesCryptoServiceProvider()
-            aes.Key = System.Text.Encoding.UTF8.GetBytes(key.PadRight(32).Substring(0, 32))
+            aes.Key = System.Text.Encoding.UTF8.GetBytes(key.PadRight(32).Substring(0, 32)).Take(32).ToArray()
             aes.IV = New Byte(15) {}
             Using decryptor As ICryptoTransform = aes.CreateDecryptor(aes.Key, aes.IV)
                 Dim buffer As Byte() = Convert.FromBase64String(cipherText)
@@ -320,7 +322,7 @@ Public Class Pk18Az
         For Each item In items
             htmlBuilder.AppendLine("<tr>")
             For Each prop In properties
-                htmlBuilder.AppendLine($"<td>{prop.GetValue(item)?.ToString()}</td>")
+                htmlBuilder.AppendLine($"<td>{System.Net.WebUtility.HtmlEncode(prop.GetValue(item)?.ToString())}</td>")
             Next
             htmlBuilder.AppendLine("</tr>")
         Next
@@ -787,12 +789,13 @@ Public Class Pk18Az
 
     Public Function FindShortestPath(graph As Dictionary(Of String, Dictionary(Of String, Integer)), start As String, [end] As String) As List(Of String)
         ' Create a dictionary to hold the shortest distance to each node
-        Dim shortestDistance = graph.Keys.ToDictionary(Function(node) node, Function(node) Integer.MaxValue)
-        Dim previousNode = graph.Keys.ToDictionary(Function(node) node, Function(node) DirectCast(Nothing, String))
+        Dim nodes = graph.Keys.Union(graph.Values.SelectMany(Function(edges) edges.Keys)).ToList() ' nodes that are only targets too
+        Dim shortestDistance = nodes.ToDictionary(Function(node) node, Function(node) Integer.MaxValue)
+        Dim previousNode = nodes.ToDictionary(Function(node) node, Function(node) DirectCast(Nothing, String))
 
         ' Distance from start node to start node is zero
         shortestDistance(start) = 0
-        Dim unvisitedNodes = New HashSet(Of String)(graph.Keys)
+        Dim unvisitedNodes = New HashSet(Of String)(nodes)
 
         ' Dijkstra's algorithm
         While unvisitedNodes.Count > 0
@@ -804,7 +807,7 @@ Public Class Pk18Az
             If shortestDistance(currentNode) = Integer.MaxValue Then Continue While
 
             ' Update distances to neighboring nodes
-            For Each neighbor In graph(currentNode).Keys
+            For Each neighbor In If(graph.ContainsKey(currentNode), graph(currentNode).Keys, Enumerable.Empty(Of String)())
                 Dim tentativeDistance As Integer = shortestDistance(currentNode) + graph(currentNode)(neighbor)
                 If tentativeDistance < shortestDistance(neighbor) Then
                     shortestDistance(neighbor) = tentativeDistance
@@ -813,8 +816,9 @@ Public Class Pk18Az
             Next
         End While
 
-        ' Build the path from start to end
+        ' Build the path from start to end (none when end cannot be reached)
         Dim path = New List(Of String)
+        If shortestDistance([end]) = Integer.MaxValue Then Return path
         Dim currentStep As String = [end]
         While currentStep IsNot Nothing
             path.Add(currentStep)
@@ -918,7 +922,7 @@ Public Class Pk18Az
 
         For x As Integer = 0 To width - 1
             For y As Integer = 0 To height - 1
-                Dim normalizedValue As Double = CDbl(matrix(x, y) - minValue) / CDbl((maxValue - minValue))
+                Dim normalizedValue As Double = CDbl(matrix(x, y) - minValue) / CDbl(Math.Max(maxValue - minValue, 1))
                 Dim grayscale As Integer = CInt(normalizedValue * 255)
                 grayscaleBuilder.Append($"[R{grayscale}G{grayscale}B{grayscale}] ")
             Next
@@ -947,7 +951,8 @@ Public Class Pk18Az
         Else
             ' Split along the dimension with more distinct values
             Dim xDimension As Integer = If(commands.Select(Function(command) command.Item1).Distinct().Count() > commands.Select(Function(command) command.Item2).Distinct().Count(), 1, 2)
-            Dim median As Integer = commands.Select(Function(command) If(xDimension = 1, command.Item1, command.Item2)).OrderBy(Function(v) v).ElementAt((commands.Count - 1) \ 2)
+            Dim values As List(Of Integer) = commands.Select(Function(command) If(xDimension = 1, command.Item1, command.Item2)).Distinct().OrderBy(Function(v) v).ToList()
+            Dim median As Integer = values((values.Count - 1) \ 2)
 
             ' Partition commands into groups based on the median
             Dim lowerCommands = commands.Where(Function(command) If(xDimension = 1, command.Item1, command.Item2) <= median).ToList()
@@ -955,7 +960,7 @@ Public Class Pk18Az
 
             ' Recursively create nested functions
             Dim lowerFunction = CreateMacro(lowerCommands, maxCount - 1)
-            Dim upperFunction = CreateMacro(upperCommands, maxCount - 1)
+            Dim upperFunction = If(upperCommands.Count > 0, CreateMacro(upperCommands, maxCount - 1), lowerFunction) ' no upper half when all commands share one position
 
             ' Return a function that calls the appropriate nested function
             Return Function(x As Integer, y As Integer)

@@ -24,6 +24,7 @@ Public Class TextHelperTests
         Dim cipherText As String = helpers.EncryptString("meet at noon", "secret")
         Assert.NotEqual("meet at noon", cipherText)
         Assert.Equal("meet at noon", helpers.DecryptString(cipherText, "secret"))
+        Assert.Equal("meet at noon", helpers.DecryptString(helpers.EncryptString("meet at noon", "schlüssel"), "schlüssel"))
     End Sub
 
     <Fact>
@@ -59,6 +60,7 @@ Public Class TextHelperTests
         Dim html As String = helpers.GenerateHtmlTable({New With {.Name = "Ann", .Age = 30}})
         Assert.Contains("<th>Name</th>", html)
         Assert.Contains("<td>Ann</td>" & Environment.NewLine & "<td>30</td>", html)
+        Assert.Contains("<td>Tom &amp; &lt;b&gt;Jerry&lt;/b&gt;</td>", helpers.GenerateHtmlTable({New With {.Name = "Tom & <b>Jerry</b>"}}))
     End Sub
 
     <Fact>
@@ -198,6 +200,7 @@ Public Class NumberHelperTests
     Public Sub GrayscaleSpansTheValueRange()
         Assert.Equal("[R0G0B0] [R255G255B255] " & Environment.NewLine & "[R128G128B128] [R255G255B255] " & Environment.NewLine,
                      helpers.ConvertToGrayscaleImage({{0, 10}, {5, 10}}))
+        Assert.Equal("[R0G0B0] [R0G0B0] " & Environment.NewLine, helpers.ConvertToGrayscaleImage({{7, 7}}))
     End Sub
 
     <Fact>
@@ -265,6 +268,12 @@ Public Class StructureHelperTests
             {"B", New Dictionary(Of String, Integer) From {{"C", 2}}},
             {"C", New Dictionary(Of String, Integer)()}}
         Assert.Equal({"A", "B", "C"}, helpers.FindShortestPath(graph, "A", "C"))
+
+        ' A node that is only a target, and a node that cannot be reached
+        graph.Remove("C")
+        Assert.Equal({"A", "B", "C"}, helpers.FindShortestPath(graph, "A", "C"))
+        graph("D") = New Dictionary(Of String, Integer)()
+        Assert.Empty(helpers.FindShortestPath(graph, "A", "D"))
     End Sub
 
     <Fact>
@@ -321,5 +330,12 @@ Public Class StructureHelperTests
 
         Dim oneName = helpers.CreateMacro(New List(Of Tuple(Of Integer, Integer, String)) From {Tuple.Create(0, 0, "a"), Tuple.Create(5, 3, "a")}, 3)
         Assert.Equal("a", oneName(9, 9))
+
+        ' Repeated positions still leave both halves filled
+        Dim repeated = helpers.CreateMacro(New List(Of Tuple(Of Integer, Integer, String)) From {Tuple.Create(0, 0, "a"), Tuple.Create(1, 0, "b"), Tuple.Create(1, 0, "b")}, 1)
+        Assert.Equal("a", repeated(0, 0))
+        Assert.Equal("b", repeated(1, 0))
+        Dim samePoint = helpers.CreateMacro(New List(Of Tuple(Of Integer, Integer, String)) From {Tuple.Create(0, 0, "a"), Tuple.Create(0, 0, "b")}, 1)
+        Assert.Equal("a", samePoint(1, 1))
     End Sub
 End Class
