@@ -536,10 +536,10 @@ Public Class Pk18Az
     ' 41. `Function` to Encode a QR Code Graphic in Base64
     Public Function Base64Encode(ByVal plainText As String) As String
         ' Create the QR code data from the text
-        Dim qrCodeImage As Object = CreateQrCode(plainText)
+        Dim qrData As Object = CreateQrCode(plainText)
 
         ' Get the PNG graphic of the QR code (with a specified size)
-        Dim qrCode As Object = New PngByteQRCode(qrCodeImage)
+        Dim qrCode As Object = New PngByteQRCode(qrData)
         Dim graphic As Object = qrCode.GetGraphic(20)
 
         ' Convert the graphic into a Base64 string
@@ -547,8 +547,8 @@ Public Class Pk18Az
     End Function
 
     ' 42. `Function` to Create the QR Code data of a text
-    Public Function CreateQrCode(ByVal vbData As String) As Object
-        Return New QRCodeGenerator().CreateQrCode(vbData, QRCodeGenerator.ECCLevel.Q)
+    Public Function CreateQrCode(ByVal plainText As String) As Object
+        Return New QRCodeGenerator().CreateQrCode(plainText, QRCodeGenerator.ECCLevel.Q)
     End Function
 
     ' 43. `Function` to Multiply Two Matrices
@@ -950,13 +950,13 @@ Public Class Pk18Az
             Return Function(x As Integer, y As Integer) mostCommonFunctionName
         Else
             ' Split along the dimension with more distinct values
-            Dim xDimension As Integer = If(commands.Select(Function(command) command.Item1).Distinct().Count() > commands.Select(Function(command) command.Item2).Distinct().Count(), 1, 2)
-            Dim values As List(Of Integer) = commands.Select(Function(command) If(xDimension = 1, command.Item1, command.Item2)).Distinct().OrderBy(Function(v) v).ToList()
+            Dim splitDimension As Integer = If(commands.Select(Function(command) command.Item1).Distinct().Count() > commands.Select(Function(command) command.Item2).Distinct().Count(), 1, 2)
+            Dim values As List(Of Integer) = commands.Select(Function(command) If(splitDimension = 1, command.Item1, command.Item2)).Distinct().OrderBy(Function(v) v).ToList()
             Dim median As Integer = values((values.Count - 1) \ 2)
 
             ' Partition commands into groups based on the median
-            Dim lowerCommands = commands.Where(Function(command) If(xDimension = 1, command.Item1, command.Item2) <= median).ToList()
-            Dim upperCommands = commands.Where(Function(command) If(xDimension = 1, command.Item1, command.Item2) > median).ToList()
+            Dim lowerCommands = commands.Where(Function(command) If(splitDimension = 1, command.Item1, command.Item2) <= median).ToList()
+            Dim upperCommands = commands.Where(Function(command) If(splitDimension = 1, command.Item1, command.Item2) > median).ToList()
 
             ' Recursively create nested functions
             Dim lowerFunction = CreateMacro(lowerCommands, maxCount - 1)
@@ -964,7 +964,7 @@ Public Class Pk18Az
 
             ' Return a function that calls the appropriate nested function
             Return Function(x As Integer, y As Integer)
-                       If (xDimension = 1 AndAlso x <= median) OrElse (xDimension = 2 AndAlso y <= median) Then
+                       If (splitDimension = 1 AndAlso x <= median) OrElse (splitDimension = 2 AndAlso y <= median) Then
                            Return lowerFunction(x, y)
                        Else
                            Return upperFunction(x, y)
