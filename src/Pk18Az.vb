@@ -379,8 +379,7 @@ Public Class Pk18Az
         End If
 
         Using rng As New RNGCryptoServiceProvider()
-            Dim password As String = New String(Enumerable.Repeat(validChars, length).Select(Function(s) s(GetSecureRandomIndex(rng, s.Length))).ToArray())
-            Return password
+            Return New String(Enumerable.Repeat(validChars, length).Select(Function(s) s(GetSecureRandomIndex(rng, s.Length))).ToArray())
         End Using
     End Function
 
@@ -539,8 +538,8 @@ Public Class Pk18Az
         Dim qrData As Object = CreateQrCode(plainText)
 
         ' Get the PNG graphic of the QR code (with a specified size)
-        Dim qrCode As Object = New PngByteQRCode(qrData)
-        Dim graphic As Object = qrCode.GetGraphic(20)
+        Dim qrCode As New PngByteQRCode(qrData)
+        Dim graphic As Byte() = qrCode.GetGraphic(20)
 
         ' Convert the graphic into a Base64 string
         Return Convert.ToBase64String(graphic)
@@ -659,7 +658,7 @@ Public Class Pk18Az
         Dim lastExecutionTime As DateTime = DateTime.MinValue
         Return Sub()
                    Dim currentTime As DateTime = DateTime.Now
-                   If CDbl((currentTime - lastExecutionTime).TotalMilliseconds) >= CDbl(intervalMilliseconds) Then
+                   If (currentTime - lastExecutionTime).TotalMilliseconds >= intervalMilliseconds Then
                        action.Invoke()
                        lastExecutionTime = currentTime
                    End If
@@ -922,7 +921,7 @@ Public Class Pk18Az
 
         For x As Integer = 0 To width - 1
             For y As Integer = 0 To height - 1
-                Dim normalizedValue As Double = CDbl(matrix(x, y) - minValue) / CDbl(Math.Max(maxValue - minValue, 1))
+                Dim normalizedValue As Double = (matrix(x, y) - minValue) / Math.Max(maxValue - minValue, 1)
                 Dim grayscale As Integer = CInt(normalizedValue * 255)
                 grayscaleBuilder.Append($"[R{grayscale}G{grayscale}B{grayscale}] ")
             Next
